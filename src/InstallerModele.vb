@@ -91,7 +91,7 @@ Public Class InstallerModele
         Dim Modele_College_2013_SV As String = "College2013SV.dotm"
 
         'Règlage pour le téléchargement
-        Dim WebPath As String = "https://modeles.example/pmwiki/uploads/Outils/"
+        Dim WebPath As String = My.Settings.WebPath
 
         '2 fichiers à télécharger pour la Synthèse Vocale (format .msi) :
         Dim speechplatform As String = "SpeechPlatformRuntime.msi"

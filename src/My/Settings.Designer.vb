@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://modeles.example/pmwiki/uploads/Outils/")>  _
+        Public ReadOnly Property WebPath() As String
+            Get
+                Return CType(Me("WebPath"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
