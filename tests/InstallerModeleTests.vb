@@ -16,7 +16,7 @@ Public Class InstallerModeleTests
     Private ReadOnly templates As String
     Private ReadOnly fenetre As Global.InstallerModele.InstallerModele
     Private ReadOnly vus As New List(Of (Nom As String, Texte As String))
-    ' Réponses au choix de dossier, dans l'ordre ; Nothing pour Annuler
+    ' Réponses au choix de dossier, dans l'ordre ; Annuler quand il n'y en a plus
     Private ReadOnly dossiersChoisis As New Queue(Of String)
 
     Public Sub New()
@@ -58,7 +58,7 @@ Public Class InstallerModeleTests
                 vus.Add(("MsgBox", CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))))
                 f.DialogResult = DialogResult.OK
             Else
-                Dim choix = dossiersChoisis.Dequeue()
+                Dim choix = If(dossiersChoisis.Count > 0, dossiersChoisis.Dequeue(), Nothing)
                 vus.Add(("Dossier", choix))
                 If choix Is Nothing Then
                     f.DialogResult = DialogResult.Cancel
@@ -206,7 +206,6 @@ Public Class InstallerModeleTests
     <Fact>
     Public Sub ChoixDuDossierAnnule_ArreteLInstallation()
         fenetre.RechercheLocale.Checked = True
-        dossiersChoisis.Enqueue(Nothing)
         Cliquer(AddressOf fenetre.Installer.PerformClick)
         Assert.Equal({"Dossier", "MsgBox"}, Noms())
         Assert.Equal("Arrêt de l'installation", vus(1).Texte)
