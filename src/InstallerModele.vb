@@ -13,7 +13,9 @@ Public Class InstallerModele
             My.Computer.Network.DownloadFile(adresse, depot)
         Catch e As Exception
             MsgBox("Une erreur est survenue lors du téléchargement" + vbCrLf + e.Message)
-            supprimerRepertoire(depot)
+            If My.Computer.FileSystem.FileExists(depot) Then
+                My.Computer.FileSystem.DeleteFile(depot)
+            End If
             Return False
         End Try
         Return True

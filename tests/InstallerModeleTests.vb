@@ -201,6 +201,7 @@ Public Class InstallerModeleTests
         Assert.Equal({"DialogMessage1", "MsgBox"}, Noms())
         Assert.StartsWith("Une erreur est survenue lors du téléchargement", vus(1).Texte)
         Assert.False(Directory.Exists(templates))
+        Assert.Empty(Directory.GetFiles(dossier, "*.zip", SearchOption.AllDirectories))
     End Sub
 
     <Fact>
