@@ -97,7 +97,7 @@ Public Class InstallerModele
 
         '2 fichiers à télécharger pour la Synthèse Vocale (format .msi) :
         Dim speechplatform As String = "SpeechPlatformRuntime.msi"
-        Dim TTSITALIAN As String = "MSSpeech_TTS_fr-FR_Hortense.msi"
+        Dim TTSFRENCH As String = "MSSpeech_TTS_fr-FR_Hortense.msi"
 
         'Variable temporaire pour la position du premier \ dans le chemin
         Dim i As Integer
@@ -392,8 +392,8 @@ Public Class InstallerModele
                         End If
                     End If
                     If (DialogMessage7.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then 'Modèle voix
-                        adresseDEST = dossierChoisi + "\" + TTSITALIAN
-                        adresseORG = WebPath + TTSITALIAN
+                        adresseDEST = dossierChoisi + "\" + TTSFRENCH
+                        adresseORG = WebPath + TTSFRENCH
                         If (My.Computer.FileSystem.FileExists(adresseDEST)) Then
                             My.Computer.FileSystem.DeleteFile(adresseDEST)
                         End If
