@@ -121,9 +121,9 @@ Public Class InstallerModele
         'Création d'un répertoire temporaire en début d'installation, supprimé en fin d'installation
         ' - Pour effectuer les téléchargements 
         ' - Pour effectuer les décompressions
-        Dim adresseModele As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
-        i = adresseModele.IndexOf("\")
-        Dim cheminTemp As String = Mid(adresseModele, i + 2, Len(adresseModele)) + "\Temp"
+        Dim adresseProgramme As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        i = adresseProgramme.IndexOf("\")
+        Dim cheminTemp As String = Mid(adresseProgramme, i + 2, Len(adresseProgramme)) + "\Temp"
 
         Dim cheminDecompressionZip As String = "" 'Pour stocker le dossier créé par la decompression
 
