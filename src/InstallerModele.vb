@@ -251,8 +251,7 @@ Public Class InstallerModele
             FolderBrowserDialog1.Description = "Indiquer le dossier où se trouve le modèle à installer"
             FolderBrowserDialog1.ShowNewFolderButton = False
             'Valeur de retour : adresse du répertoire contenant le dossier modèle
-            Dim Answer As DialogResult = Me.FolderBrowserDialog1.ShowDialog()
-            If Answer <> Windows.Forms.DialogResult.OK Then
+            If Me.FolderBrowserDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then
                 supprimerRepertoire(cheminTemp)
                 MsgBox("Arrêt de l'installation")
                 Exit Sub
@@ -370,7 +369,7 @@ Public Class InstallerModele
         supprimerRepertoire(unNomDeFichier)
 
         'Téléchargement de Addon si besoin pour la Synthèse Vocale
-        If ((EnfantPrimaireSV.Checked Or CollegeSV.Checked)) Then
+        If (EnfantPrimaireSV.Checked Or CollegeSV.Checked) Then
             If (DialogMessage5.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
                 FolderBrowserDialog1.Description = "Indiquer le dossier où il faut placer le téléchargement"
                 FolderBrowserDialog1.ShowNewFolderButton = True
