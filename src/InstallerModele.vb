@@ -344,8 +344,8 @@ Public Class InstallerModele
                 End If
                 'Copie de la nouvelle version dans le template
                 Try
-                    adresseDEST = cheminDecompressionZip + "\" + Nom_Modele + "\" + Modele
-                    My.Computer.FileSystem.CopyFile(adresseDEST, normaldotm)
+                    adresseORG = cheminDecompressionZip + "\" + Nom_Modele + "\" + Modele
+                    My.Computer.FileSystem.CopyFile(adresseORG, normaldotm)
                 Catch ex As Exception
                     MsgBox("Erreur lors de l'installation du modèle " + ex.Message)
                     supprimerRepertoire(cheminTemp)
